@@ -149,7 +149,7 @@ Public Class FrmDSS
 
     Private Sub LoopWait_Tick(sender As Object, e As EventArgs) Handles LoopWait.Tick
         Dim objPing As New Ping()
-        If LoopMain.Interval <> intITV * 2 Then LoopMain.Interval = intITV * 2
+        If LoopWait.Interval <> intITV * 2 Then LoopWait.Interval = intITV * 2
 
         If Not My.Computer.Network.IsAvailable Then
             strMSG = "Network is NOT available."
