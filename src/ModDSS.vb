@@ -40,9 +40,22 @@ Module ModDSS
         If blnDBS Then InitDataBase()
     End Sub
 
+    ''' <summary>
+    ''' Another process of this program runs. Under Mono other instances bear the name of mono
+    ''' itself; they are found by the program file on their command line.
+    ''' </summary>
     Public Function IsApplicationAlreadyRunning() As Boolean
         Dim objCUR As Process = Process.GetCurrentProcess()
-        Return Process.GetProcessesByName(objCUR.ProcessName).Any(Function(p) p.Id <> objCUR.Id)
+        Dim strEXE As String = IO.Path.GetFileName(Application.ExecutablePath)
+        For Each objPRC As Process In Process.GetProcesses()
+            Try
+                If objPRC.Id = objCUR.Id Then Continue For
+                If objPRC.ProcessName = objCUR.ProcessName OrElse
+                    File.ReadAllText($"/proc/{objPRC.Id}/cmdline").Split(ChrW(0)).Any(Function(s) IO.Path.GetFileName(s) = strEXE) Then Return True
+            Catch
+            End Try
+        Next
+        Return False
     End Function
 
     Public Function Logfile() As String

@@ -14,6 +14,9 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThrough()>
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.DSS.FrmDSS
+            ' The program ends when FrmDSS closes. Under Mono the end of the message loop can be lost
+            ' to an Application.DoEvents that follows the Close, so the process is ended here.
+            AddHandler Me.MainForm.FormClosed, Sub() Global.System.Environment.Exit(0)
         End Sub
     End Class
 End Namespace

@@ -10,7 +10,7 @@ Imports System.Reflection
 Public MustInherit Class DssTest
     Implements IDisposable
 
-    Protected Shared ReadOnly Top As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(DssTest).Assembly.Location), "..", "..", "..", "..", ".."))
+    Protected Shared ReadOnly Top As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
 
     Protected Sub New()
         InitProgram("DSS", False, True, True)
@@ -46,9 +46,10 @@ Public MustInherit Class DssTest
         Return objForm.GetType().GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objForm, objArgs)
     End Function
 
-    ''' <summary>Takes a host of the stub LAN down or brings it back (stubs/lan).</summary>
+    ''' <summary>Takes a host of the stub LAN down or brings it back (stubs/lan), and lets this
+    ''' computer forget the MAC addresses it knows, so that a host that is down fails at once.</summary>
     Protected Shared Sub Link(strHost As String, strState As String)
-        Using objPRC As Process = Process.Start("ip", $"netns exec dss-lan ip link set {strHost} {strState}")
+        Using objPRC As Process = Process.Start("sh", $"-c ""'{Top}/stubs/lan' {strHost} {strState} && ip neigh flush all""")
             objPRC.WaitForExit()
         End Using
     End Sub
