@@ -80,8 +80,9 @@ Public Class FrmDSS
                 'write LOG
                 WriteLog(strMSG)
                 strPRV = strMSG
-                Exit Sub
             End If
+            objPing.Dispose()
+            Exit Sub
         End If
 
         Try
@@ -134,7 +135,8 @@ Public Class FrmDSS
             Me.Close()
         Finally
             If strMSG <> strPRV Then
-                Tray.Text = strMSG
+                ' A tray text may hold at most 63 characters; a long host name would exceed it.
+                Tray.Text = Strings.Left(strMSG, 63)
                 'write LOG
                 WriteLog(strMSG)
                 strPRV = strMSG
@@ -143,6 +145,7 @@ Public Class FrmDSS
             ' still triggers MainRoutine.
             If intNUM >= intATT Then MainRoutine()
         End Try
+        objPing.Dispose()
 
         Application.DoEvents()
     End Sub
@@ -159,6 +162,7 @@ Public Class FrmDSS
                 WriteLog(strMSG)
                 strPRV = strMSG
             End If
+            objPing.Dispose()
             Exit Sub
         End If
 
@@ -184,9 +188,10 @@ Public Class FrmDSS
             RestartProgram()
             Me.Close()
         End Try
+        objPing.Dispose()
 
         If strMSG <> strPRV Then
-            Tray.Text = strMSG
+            Tray.Text = Strings.Left(strMSG, 63)
             'write LOG
             WriteLog(strMSG)
             strPRV = strMSG

@@ -37,6 +37,10 @@ Public Class TrayTests
             Assert.True(Pump(Function() Log().Contains("Host 'printer' is NOT online. Waiting.")))
             Assert.Equal(Drawing.Color.FromArgb(255, 255, 255), Color(objFRM.Tray.Icon))
             Assert.True(objFRM.LoopWait.Enabled)
+            strHST = "printer.second-floor.office.stub-lan.home.arpa"
+            CallPrivate(objFRM, "LoopWait_Tick", Nothing, EventArgs.Empty)
+            Assert.Contains($"Host '{strHST}' is NOT online. Waiting.", Log())
+            strHST = "printer"
             Link("printer", "up")
             Assert.True(Pump(Function() objFRM.LoopMain.Enabled))
             Assert.Equal(Drawing.Color.FromArgb(0, 176, 0), Color(objFRM.Tray.Icon))
@@ -56,6 +60,10 @@ Public Class TrayTests
         Assert.True(Pump(Function() Log().Contains("Host 'nas' is online.")))
         Assert.Equal(0, intNUM)
         Assert.Equal(Drawing.Color.FromArgb(0, 176, 0), Color(objFRM.Tray.Icon))
+        strHST = "printer.second-floor.office.stub-lan.home.arpa"
+        CallPrivate(objFRM, "LoopMain_Tick", Nothing, EventArgs.Empty)
+        Assert.Contains($"Host '{strHST}' is online.", Log())
+        strHST = "nas"
         Link("nas", "down")
         Try
             Assert.True(Pump(Function() Log().Contains("Host 'nas' is NOT online. Attempt left 1.")))
