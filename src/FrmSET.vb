@@ -44,8 +44,8 @@ Public Class FrmSET
         If IsValid() Then
             If Button2.Text = "Ok" Then
                 Try
-                    ' The ComboBox holds only "1" to "300", so this text always converts to an
-                    ' Integer.
+                    ' The ComboBox holds only "1" to "300", and IsValid requires a selection, so
+                    ' this text always converts to an Integer.
                     intATT = ComboBox1.Text
                     If RadioButton1.Checked Then intCHC = 1
                     If RadioButton2.Checked Then intCHC = 2
@@ -212,11 +212,14 @@ Public Class FrmSET
         If My.Computer.FileSystem.FileExists($"{Path}\database import.txt") Then
             Dim strTXT As String = File.ReadAllText($"{Path}\database import.txt")
             ' "<span>Updated:" is 14 characters, so IntSta points just past the colon, and intEnd
-            ' is the length of the text up to the next "</span>".
+            ' is the length of the text up to the next "</span>". A page without them, or without
+            ' a date between them, is treated like a failed download.
             Dim IntSta As Integer = InStr(strTXT, "<span>Updated:") + 14
             Dim intEnd As Integer = InStr(IntSta, strTXT, "</span>") - IntSta
-            dtmWRK = Trim(Mid(strTXT, IntSta, intEnd))
+            Dim blnDAT As Boolean = IntSta > 14 AndAlso intEnd >= 0 AndAlso IsDate(Trim(Mid(strTXT, IntSta, intEnd)))
+            If blnDAT Then dtmWRK = Trim(Mid(strTXT, IntSta, intEnd))
             My.Computer.FileSystem.DeleteFile($"{Path}\database import.txt")
+            If Not blnDAT Then WriteLog($"Problems downloading 'database import.txt'.") : Exit Sub
         Else
             WriteLog($"Problems downloading 'database import.txt'.")
             Exit Sub
@@ -256,6 +259,8 @@ Public Class FrmSET
 
         Label1.BackColor = SystemColors.Control
         Label1.ForeColor = SystemColors.ControlText
+        Label3.BackColor = SystemColors.Control
+        Label3.ForeColor = SystemColors.ControlText
         Button1.BackColor = Button4.BackColor
         Button1.ForeColor = Button4.ForeColor
         Button1.UseVisualStyleBackColor = True
@@ -272,6 +277,13 @@ Public Class FrmSET
             ListView1.Select()
             IsValid = False
         End Try
+
+        ' No value is selected when the stored number is outside 1 to 300 (see InitPart2).
+        If ComboBox1.SelectedIndex = -1 Then
+            Label3.BackColor = Color.Red
+            Label3.ForeColor = Color.White
+            IsValid = False
+        End If
 
         If Label5.Text = "" Then
             Button1.BackColor = Color.Red
@@ -370,6 +382,9 @@ Public Class FrmSET
             End If
 
         Catch
+        Finally
+            ' Each scan creates one Ping per address; it is done once its reply is handled.
+            DirectCast(sender, Ping).Dispose()
         End Try
 
     End Sub

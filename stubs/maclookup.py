@@ -1,5 +1,6 @@
 """Stand-in for maclookup.app's CSV database pages, for the stub LAN (HTTPS on 443).
-/downloads/csv-database          a page with "<span>Updated: YYYY-MM-DD</span>", the CSV's date
+/downloads/csv-database          a page with "<span>Updated: YYYY-MM-DD</span>", the CSV's date,
+                                 or CERTDIR/page.html while a test puts one there
 /downloads/csv-database/get-db   the CSV file itself
 Usage: maclookup.py CERTDIR CSVFILE"""
 import datetime, http.server, os, ssl, sys
@@ -14,6 +15,8 @@ class Handler(http.server.BaseHTTPRequestHandler):
             date = datetime.date.fromtimestamp(os.path.getmtime(csvfile))
             body = f"<html><body><span>Updated: {date:%Y-%m-%d}</span></body></html>".encode()
             kind = "text/html"
+            if os.path.exists(f"{certdir}/page.html"):
+                body = open(f"{certdir}/page.html", "rb").read()
         elif path == "/downloads/csv-database/get-db":
             body, kind = open(csvfile, "rb").read(), "text/csv"
         else:

@@ -64,6 +64,16 @@ Public Class SettingsTests
         Finally
             Link("gw", "up")
         End Try
+
+        File.WriteAllText(Logfile(), "")
+        File.WriteAllText(IO.Path.Combine(Top, "stubs", "cert", "page.html"), "<html><body><span>Service unavailable</span></body></html>")
+        Try
+            objFRM.Button3.PerformClick()
+            Assert.Contains("Problems downloading 'database import.txt'.", Log())
+            Assert.False(objFRM.Button5.Visible)
+        Finally
+            File.Delete(IO.Path.Combine(Top, "stubs", "cert", "page.html"))
+        End Try
     End Sub
 
     <Fact>
@@ -109,7 +119,7 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub Save_ChecksInputThenStoresAndStartsWaitLoop()
-        Save("", strViewer:="")
+        Save("", intAttempts:=500, strViewer:="")
         Dim objFRM As FrmSET = Open()
         objFRM.Button2.PerformClick()
         Assert.Equal(Drawing.Color.Red, objFRM.Label1.BackColor)
@@ -119,6 +129,9 @@ Public Class SettingsTests
         objFRM.ListView1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "gw").Selected = True
         objFRM.Label5.Text = "/bin/true"
         objFRM.RadioButton5.Checked = True
+        objFRM.Button2.PerformClick()
+        Assert.Equal(Drawing.Color.Red, objFRM.Label3.BackColor)
+        Assert.Equal("Check data input", objFRM.Button2.Text)
         objFRM.ComboBox1.SelectedIndex = 19
         objFRM.Button2.PerformClick()
         Assert.Equal("Ok", objFRM.Button2.Text)
