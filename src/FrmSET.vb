@@ -76,7 +76,7 @@ Public Class FrmSET
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Enabled = False
         Button2.Text = cntChk
-        InitPart1()
+        InitForm()
         Enabled = True
     End Sub
 
@@ -87,7 +87,7 @@ Public Class FrmSET
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         Enabled = False
         UpDateDb()
-        InitPart1()
+        InitForm()
         Button5.Visible = False
         Button2.Text = cntChk
         Enabled = True
@@ -107,7 +107,7 @@ Public Class FrmSET
 
     Private Sub FrmSET_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LinkLabel1.Links.Add(0, LinkLabel1.Text.Length, "https://github.com/zarunbal/LogExpert/")
-        InitPart1()
+        InitForm()
     End Sub
 
     Private Function GetMacVendor(MAC As String) As String
@@ -142,17 +142,17 @@ Public Class FrmSET
     End Function
 
     ''' <summary>
-    ''' InitPart2 loads the stored settings first, and InitPart3 creates the vendors table before
-    ''' InitPart4 reads the update date and InitPart5 triggers vendor lookups.
+    ''' InitControls loads the stored settings first, and InitVendorTable creates the vendors table
+    ''' before CheckVendorDatabaseDate reads the update date and ScanNetwork triggers vendor lookups.
     ''' </summary>
-    Private Sub InitPart1()
-        InitPart2()
-        InitPart3()
-        InitPart4()
-        InitPart5()
+    Private Sub InitForm()
+        InitControls()
+        InitVendorTable()
+        CheckVendorDatabaseDate()
+        ScanNetwork()
     End Sub
 
-    Private Sub InitPart2()
+    Private Sub InitControls()
         InitProgram("DSS", False, False, True)
         Icon = My.Resources.Source.Pdd86_2
         Label2.Text = ""
@@ -196,7 +196,7 @@ Public Class FrmSET
         objLVS.Order = SortOrder.Ascending
     End Sub
 
-    Private Sub InitPart3()
+    Private Sub InitVendorTable()
         If Not IsTable("vendors") Then
             Call DbSQLExecuteSingle(
                 "CREATE TABLE `vendors` (" & vbCrLf &
@@ -207,7 +207,7 @@ Public Class FrmSET
         End If
     End Sub
 
-    Private Sub InitPart4()
+    Private Sub CheckVendorDatabaseDate()
         DownloadFile("https://maclookup.app/downloads/csv-database", $"{Path}\database import.txt")
         If My.Computer.FileSystem.FileExists($"{Path}\database import.txt") Then
             Dim strTXT As String = File.ReadAllText($"{Path}\database import.txt")
@@ -225,8 +225,8 @@ Public Class FrmSET
             Exit Sub
         End If
 
-        ' InitPart3 seeds "1979-12-31" for a new table, so a fresh database never equals the
-        ' published date and the update button is offered.
+        ' InitVendorTable seeds "1979-12-31" for a new table, so a fresh database never equals
+        ' the published date and the update button is offered.
         If GetSetting("UpdateDB", "1980-01-01") = dtmWRK Then
             WriteLog($"The MAC vendor database is up to date.")
             Button5.Visible = False
@@ -239,15 +239,15 @@ Public Class FrmSET
 
     End Sub
 
-    Private Sub InitPart5()
+    Private Sub ScanNetwork()
         Dim NetGW As String = NetworkGateway()
 
         If NetGW <> "" Then
             Dim IpAddress As String() = NetGW.Split("."c)
             ' Only the first three octets of the gateway are kept, so the scan covers that /24
-            ' range, hosts .1 to .254, matching the "out of 254" text in Ping2.
+            ' range, hosts .1 to .254, matching the "out of 254" text in PingCompleted.
             For i = 1 To 254
-                Ping1($"{IpAddress(0)}.{IpAddress(1)}.{IpAddress(2)}.{i}", 1, intPNG)
+                PingHost($"{IpAddress(0)}.{IpAddress(1)}.{IpAddress(2)}.{i}", 1, intPNG)
             Next
         End If
 
@@ -278,7 +278,7 @@ Public Class FrmSET
             IsValid = False
         End Try
 
-        ' No value is selected when the stored number is outside 1 to 300 (see InitPart2).
+        ' No value is selected when the stored number is outside 1 to 300 (see InitControls).
         If ComboBox1.SelectedIndex = -1 Then
             Label3.BackColor = Color.Red
             Label3.ForeColor = Color.White
@@ -326,16 +326,16 @@ Public Class FrmSET
         IsValid()
     End Sub
 
-    Private Sub Ping1(host As String, attempts As Integer, timeout As Integer)
+    Private Sub PingHost(host As String, attempts As Integer, timeout As Integer)
         For I As Integer = 0 To attempts - 1
             taskList.Add(Task.Run(
             Sub()
                 Try
-                    Dim pingClass As Ping = New Ping
-                    AddHandler pingClass.PingCompleted, AddressOf Ping2
-                    ' The host string is passed as UserState so Ping2 knows which address
-                    ' answered.
-                    pingClass.SendAsync(host, timeout, host)
+                    Dim objPing As Ping = New Ping
+                    AddHandler objPing.PingCompleted, AddressOf PingCompleted
+                    ' The host string is passed as UserState so PingCompleted knows which
+                    ' address answered.
+                    objPing.SendAsync(host, timeout, host)
                 Catch
                 End Try
             End Sub))
@@ -346,7 +346,7 @@ Public Class FrmSET
     ''' Runs when a ping completes; only successful replies become list rows, and any exception
     ''' drops that host silently.
     ''' </summary>
-    Private Sub Ping2(sender As Object, e As PingCompletedEventArgs)
+    Private Sub PingCompleted(sender As Object, e As PingCompletedEventArgs)
         Try
             If e.Reply IsNot Nothing AndAlso
                 e.Reply.Status = IPStatus.Success Then
@@ -457,8 +457,8 @@ Public Class FrmSET
 
             My.Computer.FileSystem.RenameFile(strOld, strNew)
             Call DeleteIdenticalFiles(Path, "database import*.csv")
-            ' Storing the published date makes the next InitPart4 report the database as up to
-            ' date.
+            ' Storing the published date makes the next CheckVendorDatabaseDate report the database as
+            ' up to date.
             SetSetting("UpdateDB", dtmWRK.ToString("yyyy-MM-dd"))
         Else
             WriteLog($"Problems downloading 'database import.csv'.")
